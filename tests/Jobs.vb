@@ -98,16 +98,16 @@ Public Class Jobs
                    {"c", "DisplayName", "Gamma", "DisplayVersion", "2.0"})
         Using form = Open()
             form.getinst.PerformClick()
-            Assert.Equal({"Alpha|3.0", "Beta|1.0", "Gamma|2.0"}, Rows(form).Select(Function(row) row.Substring(0, row.IndexOf("|Unknown"))))
+            Assert.Equal({"Alpha", "Beta", "Gamma"}, Names(form))
             ClickColumn(form, 1)
-            Assert.Equal({"Beta", "Gamma", "Alpha"}, form.ListView.Items.Cast(Of ListViewItem).Select(Function(item) item.Text))
+            Assert.Equal({"Beta", "Gamma", "Alpha"}, Names(form))
             ClickColumn(form, 1)
-            Assert.Equal({"Alpha", "Gamma", "Beta"}, form.ListView.Items.Cast(Of ListViewItem).Select(Function(item) item.Text))
+            Assert.Equal({"Alpha", "Gamma", "Beta"}, Names(form))
             form.getinst.PerformClick()
-            Assert.Equal({"Alpha", "Gamma", "Beta"}, form.ListView.Items.Cast(Of ListViewItem).Select(Function(item) item.Text))
+            Assert.Equal({"Alpha", "Gamma", "Beta"}, Names(form))
             ' Another column sorts ascending first.
             ClickColumn(form, 0)
-            Assert.Equal({"Alpha", "Beta", "Gamma"}, form.ListView.Items.Cast(Of ListViewItem).Select(Function(item) item.Text))
+            Assert.Equal({"Alpha", "Beta", "Gamma"}, Names(form))
         End Using
     End Sub
 

@@ -47,6 +47,10 @@ Module Machine
         Return form.ListView.Items.Cast(Of ListViewItem).Select(Function(item) String.Join("|", item.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(cell) cell.Text))).ToArray()
     End Function
 
+    Function Names(form As Form1) As IEnumerable(Of String)
+        Return form.ListView.Items.Cast(Of ListViewItem).Select(Function(item) item.Text)
+    End Function
+
     Sub ClickColumn(form As Form1, column As Integer)
         GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.ListView, {New ColumnClickEventArgs(column)})
     End Sub
