@@ -172,9 +172,9 @@ Public Class Form1
 
                                 pDisName = objItem.Description
                                 hotfixID = objItem.HotFixID
-                                rawDate = objItem.InstalledOn
+                                rawDate = objItem.InstalledOn & ""
 
-                                ' InstalledOn is either empty, a slash date kept as it is, or a
+                                ' InstalledOn is null or empty (read as ""), a slash date kept as it is, or a
                                 ' hexadecimal FILETIME (100-ns ticks since 1601). FromFileTime
                                 ' gives local time. Text that is not hex throws, and the date
                                 ' becomes "Unknown".

@@ -50,11 +50,13 @@ Public Class Jobs
         SetPatches("KB10" & vbTab & "Security Update" & vbTab & "01cf532211396000",
                    "KB11" & vbTab & "Update" & vbTab & "4/12/2014",
                    "KB12" & vbTab & "Hotfix" & vbTab,
+                   "KB14" & vbTab & "Hotfix",
                    "KB13" & vbTab & "Service Pack" & vbTab & "01cf6ea2ddaea000",
                    "File 1" & vbTab & "Update" & vbTab & "4/1/2014")
         Dim all = {Editor(),
                    "Hotfix for Windows (KB3)|Unknown|Unknown|2014",
                    "Hotfix: KB12|Unknown|Unknown|Unknown",
+                   "Hotfix: KB14|Unknown|Unknown|Unknown",
                    "Security Update for Windows (KB1)|Unknown|Unknown|Unknown",
                    "Security Update: KB10|Unknown|Unknown|08/04/2014",
                    "Service Pack|Unknown|Unknown|13/05/2014",
