@@ -464,7 +464,7 @@ Public Class Form1
     Private Sub Form1_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Writes back the header and footer captured by print_Click, so the page-setup change
         ' lasts only while the form is open.
-        If Not curFooter = Nothing Then
+        If Not curFooter Is Nothing Then
             Try
                 Dim userRoot As RegistryKey = Registry.CurrentUser
                 Dim subkey As RegistryKey
