@@ -50,6 +50,7 @@ Public Class Form1
             ' The progress bar's denominator starts as the registry entry count, and the patch
             ' count is added below so one bar spans both loops.
             subKeyCount = sk1.SubKeyCount
+            sk1.Close()
 
             Dim patches
             If hotfix.Checked = False Or securatyupdate.Checked = False Or updates.Checked = False Then
@@ -84,6 +85,7 @@ Public Class Form1
                 pDisVersion = CType(sk2.GetValue("DisplayVersion", "Unknown"), String)
                 InstallLocation = CType(sk2.GetValue("InstallLocation", "Unknown"), String)
                 installdate = CType(sk2.GetValue("InstallDate", "Unknown"), String)
+                sk2.Close()
 
                 If pDisName = "" Then pDisName = "Unknown"
                 If pDisVersion = "" Then pDisVersion = "Unknown"
