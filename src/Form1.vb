@@ -176,7 +176,7 @@ Public Class Form1
                                 hotfixID = objItem.HotFixID
                                 rawDate = objItem.InstalledOn & ""
 
-                                ' InstalledOn is null or empty (read as ""), a slash date kept as it is, or a
+                                ' InstalledOn is null, empty, a slash date kept as it is, or a
                                 ' hexadecimal FILETIME (100-ns ticks since 1601). FromFileTime
                                 ' gives local time. Text that is not hex throws, and the date
                                 ' becomes "Unknown".
