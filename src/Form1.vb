@@ -28,7 +28,7 @@ Public Class Form1
     Dim running As Boolean = False
 
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles getinst.Click
+    Private Sub getinst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles getinst.Click
         If running = False Then
             running = True
             ListView.Items.Clear()

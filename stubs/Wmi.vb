@@ -1,4 +1,4 @@
-' Stand-in, off Windows only, for the COM objects that Form1.Button1_Click asks for: the
+' Stand-in, off Windows only, for the COM objects that Form1.getinst_Click asks for: the
 ' Scripting.FileSystemObject and the WMI service behind GetObject("winmgmts:..."). Its patch list
 ' is read from the text file that the WMI_PATCHES environment variable names, one patch a line:
 ' HotFixID, Description and InstalledOn as WMI gives them, separated by tabs; a line without an
