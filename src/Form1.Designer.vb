@@ -21,7 +21,7 @@ Partial Class Form1
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
         Me.getinst = New System.Windows.Forms.Button()
-        Me.securatyupdate = New System.Windows.Forms.CheckBox()
+        Me.securityupdate = New System.Windows.Forms.CheckBox()
         Me.updates = New System.Windows.Forms.CheckBox()
         Me.hotfix = New System.Windows.Forms.CheckBox()
         Me.print = New System.Windows.Forms.Button()
@@ -47,17 +47,17 @@ Partial Class Form1
         Me.getinst.Text = "Get Installed Programs"
         Me.getinst.UseVisualStyleBackColor = True
         '
-        'securatyupdate
+        'securityupdate
         '
-        Me.securatyupdate.AutoSize = True
-        Me.securatyupdate.Checked = True
-        Me.securatyupdate.CheckState = System.Windows.Forms.CheckState.Checked
-        Me.securatyupdate.Location = New System.Drawing.Point(150, 27)
-        Me.securatyupdate.Name = "securatyupdate"
-        Me.securatyupdate.Size = New System.Drawing.Size(211, 17)
-        Me.securatyupdate.TabIndex = 4
-        Me.securatyupdate.Text = "Don’t show Windows Security Updates"
-        Me.securatyupdate.UseVisualStyleBackColor = True
+        Me.securityupdate.AutoSize = True
+        Me.securityupdate.Checked = True
+        Me.securityupdate.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.securityupdate.Location = New System.Drawing.Point(150, 27)
+        Me.securityupdate.Name = "securityupdate"
+        Me.securityupdate.Size = New System.Drawing.Size(211, 17)
+        Me.securityupdate.TabIndex = 4
+        Me.securityupdate.Text = "Don’t show Windows Security Updates"
+        Me.securityupdate.UseVisualStyleBackColor = True
         '
         'updates
         '
@@ -182,7 +182,7 @@ Partial Class Form1
         Me.Controls.Add(Me.print)
         Me.Controls.Add(Me.hotfix)
         Me.Controls.Add(Me.updates)
-        Me.Controls.Add(Me.securatyupdate)
+        Me.Controls.Add(Me.securityupdate)
         Me.Controls.Add(Me.getinst)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MinimumSize = New System.Drawing.Size(370, 406)
@@ -193,7 +193,7 @@ Partial Class Form1
 
     End Sub
     Friend WithEvents getinst As System.Windows.Forms.Button
-    Friend WithEvents securatyupdate As System.Windows.Forms.CheckBox
+    Friend WithEvents securityupdate As System.Windows.Forms.CheckBox
     Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
     Friend WithEvents hotfix As System.Windows.Forms.CheckBox
     Friend WithEvents updates As System.Windows.Forms.CheckBox

@@ -53,7 +53,7 @@ Public Class Form1
             sk1.Close()
 
             Dim patches
-            If hotfix.Checked = False Or securatyupdate.Checked = False Or updates.Checked = False Then
+            If hotfix.Checked = False Or securityupdate.Checked = False Or updates.Checked = False Then
                 Try
 
                     Dim objFSO = CreateObject("Scripting.FileSystemObject")
@@ -120,7 +120,7 @@ Public Class Form1
                     If pDisName = "False" Then
                     ElseIf pDisName = " " Then
                     ElseIf pDisName.Contains("Security Update") Then
-                        If securatyupdate.Checked Then
+                        If securityupdate.Checked Then
                         Else
                             ListView.Items.Add(lvItem)
                         End If
@@ -152,7 +152,7 @@ Public Class Form1
             Next subKeyName
 
 
-            If hotfix.Checked = False Or securatyupdate.Checked = False Or updates.Checked = False Then
+            If hotfix.Checked = False Or securityupdate.Checked = False Or updates.Checked = False Then
 
                 If patches Is Nothing Then
                 Else
@@ -226,7 +226,7 @@ Public Class Form1
                                     If desc = "False" Then
                                     ElseIf desc = " " Then
                                     ElseIf desc.Contains("Security Update") Then
-                                        If securatyupdate.Checked Then
+                                        If securityupdate.Checked Then
                                         Else
                                             ListView.Items.Add(lvItem)
                                         End If

@@ -31,7 +31,7 @@ Public Class Jobs
         GetType(Form1).GetMethod("Main").Invoke(Nothing, Nothing)
         Assert.Equal("Installed Program Finder", shown.Text)
         Assert.Equal({"Get Installed Programs", "Print List", "Save List"}, {shown.getinst.Text, shown.print.Text, shown.save.Text})
-        Assert.True(shown.hotfix.Checked And shown.securatyupdate.Checked And shown.updates.Checked)
+        Assert.True(shown.hotfix.Checked And shown.securityupdate.Checked And shown.updates.Checked)
         Assert.Equal(4, shown.ListView.Columns.Count)
     End Sub
 
@@ -65,14 +65,14 @@ Public Class Jobs
                    "Windows Update: KB11|Unknown|Unknown|4/12/2014"}
         Using form = Open()
             form.hotfix.Checked = False
-            form.securatyupdate.Checked = False
+            form.securityupdate.Checked = False
             form.updates.Checked = False
             form.getinst.PerformClick()
             Assert.Equal(all, Rows(form))
 
             ' Each box still hides its own kind, from the registry and from WMI.
             For Each kind In {New With {.box = form.hotfix, .hidden = {"Hotfix for", "Hotfix:"}},
-                              New With {.box = form.securatyupdate, .hidden = {"Security Update for", "Security Update:"}},
+                              New With {.box = form.securityupdate, .hidden = {"Security Update for", "Security Update:"}},
                               New With {.box = form.updates, .hidden = {"Update for", "Windows Update:"}}}
                 kind.box.Checked = True
                 form.getinst.PerformClick()
