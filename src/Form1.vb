@@ -270,26 +270,26 @@ Public Class Form1
                 order = SortOrder.Ascending
             End If
 
-            Dim i3 As Integer
+            Dim sortColumn As Integer
 
             Try
                 If m_SortingColumn Is prodname Then
-                    i3 = 0
+                    sortColumn = 0
                 ElseIf m_SortingColumn Is version Then
-                    i3 = 1
+                    sortColumn = 1
                 ElseIf m_SortingColumn Is location Then
-                    i3 = 2
+                    sortColumn = 2
                 ElseIf m_SortingColumn Is instdate Then
-                    i3 = 3
-                Else : i3 = 0
+                    sortColumn = 3
+                Else : sortColumn = 0
 
 
                 End If
             Catch ex As Exception
-                i3 = 0
+                sortColumn = 0
 
             End Try
-                ListView.ListViewItemSorter = New ListViewComparer(i3, order)
+                ListView.ListViewItemSorter = New ListViewComparer(sortColumn, order)
                 ListView.Sort()
 
             ProgressBar.Value = 0
