@@ -184,10 +184,7 @@ Public Class Form1
                                     InstalledOn = rawDate
                                 Else
                                     Try
-                                        Dim sb As System.Int64 = Convert.ToInt64(rawDate, 16)
-                                        Dim dt As DateTime
-                                        dt = DateTime.FromFileTime(sb)
-                                        InstalledOn = dt.ToString("dd/MM/yyyy")
+                                        InstalledOn = DateTime.FromFileTime(Convert.ToInt64(rawDate, 16)).ToString("dd/MM/yyyy")
                                     Catch ex As Exception
                                         InstalledOn = "Unknown"
                                     End Try
