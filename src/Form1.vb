@@ -81,10 +81,10 @@ Public Class Form1
 
                 Dim InstallLocation As String
                 Dim installdate As String
-                pDisName = CType(sk2.GetValue("DisplayName", False), String)
-                pDisVersion = CType(sk2.GetValue("DisplayVersion", "Unknown"), String)
-                InstallLocation = CType(sk2.GetValue("InstallLocation", "Unknown"), String)
-                installdate = CType(sk2.GetValue("InstallDate", "Unknown"), String)
+                pDisName = sk2.GetValue("DisplayName", False)
+                pDisVersion = sk2.GetValue("DisplayVersion", "Unknown")
+                InstallLocation = sk2.GetValue("InstallLocation", "Unknown")
+                installdate = sk2.GetValue("InstallDate", "Unknown")
                 sk2.Close()
 
                 If pDisName = "" Then pDisName = "Unknown"
