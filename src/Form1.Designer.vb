@@ -194,7 +194,6 @@ Partial Class Form1
     End Sub
     Friend WithEvents getinst As System.Windows.Forms.Button
     Friend WithEvents securityupdate As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
     Friend WithEvents hotfix As System.Windows.Forms.CheckBox
     Friend WithEvents updates As System.Windows.Forms.CheckBox
     Friend WithEvents print As System.Windows.Forms.Button

@@ -8,7 +8,6 @@ Imports System.IO
 ''' present.
 ''' </summary>
 Public Class Form1
-    Dim lvItem As ListViewItem
     Dim m_SortingColumn As ColumnHeader
     ''' <summary>
     ''' Holds "&gt;" for ascending and "&lt;" for descending. It stays Nothing until a column is
