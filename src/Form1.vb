@@ -144,9 +144,8 @@ Public Class Form1
                 i = i + 1
                 ' VB "/" divides as floating point, and assigning to Integer rounds. For example,
                 ' 3 of 8 gives 37.5, stored as 38. The count never passes subKeyCount, so the
-                ' value stays within the bar's default maximum of 100.
-                Dim value As Integer = (i / subKeyCount) * 100
-                ProgressBar.Value = value
+                ' value stays within the bar's Maximum.
+                ProgressBar.Value = (i / subKeyCount) * ProgressBar.Maximum
 
             Next subKeyName
 
@@ -245,8 +244,7 @@ Public Class Form1
 
                                 End If
                                 i = i + 1
-                                Dim value As Integer = (i / subKeyCount) * 100
-                                ProgressBar.Value = value
+                                ProgressBar.Value = (i / subKeyCount) * ProgressBar.Maximum
                             End If
                         Next
                     End If
