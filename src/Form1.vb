@@ -394,14 +394,14 @@ Public Class Form1
 
         ' Display the dialog.
 
-        Dim r As MsgBoxResult
+        Dim r As DialogResult
         Dim fileName As String
         Dim sw As StreamWriter
         Dim res As MsgBoxResult
         Do
             r = SaveFileDialog.ShowDialog()
             ' Cancelling the dialog leaves without writing a file.
-            If r <> MsgBoxResult.Ok Then Exit Sub
+            If r <> DialogResult.OK Then Exit Sub
             ' ".html" is always appended, so a chosen "list.html" is saved as "list.html.html".
             ' The existence check and prompt use this final name.
             fileName = SaveFileDialog.FileName + ".html"
